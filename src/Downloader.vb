@@ -18,7 +18,7 @@ Module Downloader
     ''' Starts at 0 so the first plain RequestPage asks for page 1.
     ''' </summary>
     Private pageNumber As UInteger = 0
-    Private ReadOnly u1 As String = "https://news.example/wp-json/wp/v2/posts/?per_page=8&page="
+    Private ReadOnly u1 As String = ConfigurationManager.AppSettings("SiteAddress") & "/wp-json/wp/v2/posts/?per_page=8&page="
     Private ReadOnly u2 As String = "&categories_exclude=4715"
     Private downloadAll As Boolean
     Private responseStatus As String = String.Empty
@@ -35,6 +35,7 @@ Module Downloader
         ' worker would throw InvalidOperationException.
         If BgWorkerDownloaderIsBusy() Then Exit Sub
         downloadAll = all
+        responseStatus = String.Empty
         ' Loading all restarts from page 1 and clears the list, so titles already shown are not
         ' added twice.
         If all Then
@@ -81,8 +82,8 @@ Module Downloader
                 If DirectCast(ex, WebException).Response IsNot Nothing Then
                     Dim r As New StreamReader(DirectCast(ex, WebException).Response.GetResponseStream(), Encoding.UTF8)
                     ' A request past the last page returns an error body containing
-                    ' rest_post_invalid_page_number, and this extra dialog is skipped for it.
-                    If Not r.ReadToEnd.Contains("rest_post_invalid_page_number") Then MessageBox.Show(ex.Message, "Завантажено вже всі сторінки", MessageBoxButton.OK, MessageBoxImage.Error)
+                    ' rest_post_invalid_page_number, and this extra dialog shows for it alone.
+                    If r.ReadToEnd.Contains("rest_post_invalid_page_number") Then MessageBox.Show(ex.Message, "Завантажено вже всі сторінки", MessageBoxButton.OK, MessageBoxImage.Error)
                     r.Dispose()
                 End If
 
