@@ -2,7 +2,6 @@ Imports Newtonsoft.Json.Linq
 Imports System.ComponentModel
 Imports System.Web
 Imports System.Net
-Imports System.Web.Script.Serialization
 Imports System.IO
 Imports System.Net.Cache
 Imports System.Text
@@ -18,8 +17,8 @@ Module Downloader
     ''' Starts at 0 so the first plain RequestPage asks for page 1.
     ''' </summary>
     Private pageNumber As UInteger = 0
-    Private ReadOnly u1 As String = ConfigurationManager.AppSettings("SiteAddress") & "/wp-json/wp/v2/posts/?per_page=8&page="
-    Private ReadOnly u2 As String = "&categories_exclude=4715"
+    Private ReadOnly postsPageUrl As String = ConfigurationManager.AppSettings("SiteAddress") & "/wp-json/wp/v2/posts/?per_page=8&page="
+    Private ReadOnly excludedCategoryQuery As String = "&categories_exclude=4715"
     Private downloadAll As Boolean
     Private responseStatus As String = String.Empty
 
@@ -57,7 +56,7 @@ Module Downloader
         Dim myStreamReader As StreamReader = Nothing
         Dim myHttpWebRequest As HttpWebRequest = Nothing
 
-        Dim url As String = u1 & pageNumber & u2
+        Dim url As String = postsPageUrl & pageNumber & excludedCategoryQuery
         Try
             ' Create a new 'HttpWebRequest' object for the specified URL.
             myHttpWebRequest = DirectCast(WebRequest.Create(url), HttpWebRequest)
@@ -114,7 +113,6 @@ Module Downloader
         If String.IsNullOrEmpty(str) Then Exit Sub
 
         Try
-            Dim jss = New JavaScriptSerializer()
             Dim result As JArray = JArray.Parse(str)
             For Each line As JToken In result
                 Dim cats As New List(Of String)()
