@@ -73,7 +73,7 @@ Class MainWindow
     ''' <summary>
     ''' Emptying the field raises TextChanged, which shows all titles again.
     ''' </summary>
-    Private Sub HidefindField_Executed(sender As Object, e As ExecutedRoutedEventArgs)
+    Private Sub HideFindField_Executed(sender As Object, e As ExecutedRoutedEventArgs)
         FindField.Clear()
         FindField.Visibility = Visibility.Collapsed
     End Sub

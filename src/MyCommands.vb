@@ -16,23 +16,23 @@ Public Module MyCommands
     ''' </summary>
     Private loadAllCommand As RoutedCommand = Nothing
     Private focusFindFieldCommand As RoutedCommand = Nothing
-    Private HidefindFieldCommand As RoutedCommand = Nothing
-    Private FilterByCategoryCommand As RoutedCommand = Nothing
+    Private hideFindFieldCommand As RoutedCommand = Nothing
+    Private filterByCategoryCommand As RoutedCommand = Nothing
 
     Public ReadOnly Property FilterByCategory As RoutedCommand
         Get
-            If FilterByCategoryCommand Is Nothing Then
-                FilterByCategoryCommand = New RoutedCommand("FilterByCategory", GetType(MyCommands))
+            If filterByCategoryCommand Is Nothing Then
+                filterByCategoryCommand = New RoutedCommand("FilterByCategory", GetType(MyCommands))
             End If
-            Return FilterByCategoryCommand
+            Return filterByCategoryCommand
         End Get
     End Property
-    Public ReadOnly Property HidefindField As RoutedCommand
+    Public ReadOnly Property HideFindField As RoutedCommand
         Get
-            If HidefindFieldCommand Is Nothing Then
-                HidefindFieldCommand = New RoutedCommand("HidefindField", GetType(MyCommands))
+            If hideFindFieldCommand Is Nothing Then
+                hideFindFieldCommand = New RoutedCommand("HideFindField", GetType(MyCommands))
             End If
-            Return HidefindFieldCommand
+            Return hideFindFieldCommand
         End Get
     End Property
 
